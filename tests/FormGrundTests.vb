@@ -41,8 +41,12 @@ Public Class FormGrundTests
         Return Form.Controls("AktuellerDatensatz").Text
     End Function
 
+    Private Function DataFile() As String
+        Return Shown().Split("-"c)(0).Trim()
+    End Function
+
     Private Function DataLines() As String()
-        Return File.ReadAllLines(Shown().Split("-"c)(0).Trim())
+        Return File.ReadAllLines(DataFile())
     End Function
 
     Private Sub StartObservation()
@@ -86,7 +90,7 @@ Public Class FormGrundTests
         Assert.StartsWith("**Data", Zeilen(0))
         Assert.Equal("CountNumber;CodeObs;Weather;Companions_None;Companions_Child;Companions_Adult;Companions_Dog;Observer;" &
                      "Age_group;Activity_Walking;Activity_Talking;Activity_Eating;Activity_Phone;Group_Alone;Group_With_child;Group_With_adult;Remark", Zeilen(1))
-        Dim Syntax = File.ReadAllText(Path.ChangeExtension(Shown().Split("-"c)(0).Trim(), ".sps"))
+        Dim Syntax = File.ReadAllText(Path.ChangeExtension(DataFile(), ".sps"))
         Assert.Contains("/FIRSTCASE=3", Syntax)
         Assert.Contains("Companions_Dog Auto", Syntax)
         Assert.Contains("Value labels Weather", Syntax)
