@@ -27,6 +27,10 @@ Public Class FormGrundTests
         Return Form.Controls.OfType(Of GroupBox).Single(Function(g) g.Text = Titel)
     End Function
 
+    Private Function TextOf(Titel As String) As TextBox
+        Return Group(Titel).Controls.OfType(Of TextBox).Single()
+    End Function
+
     Private Sub Answer(Titel As String, ParamArray Alternativen As String())
         For Each Alternative In Alternativen
             Group(Titel).Controls.OfType(Of Button).Single(Function(b) b.Text = Alternative).PerformClick()
@@ -65,7 +69,7 @@ Public Class FormGrundTests
     Public Sub StartBuildsTheSessionSheet()
         Assert.Matches("^A\d+\.txt - Session Info\.$", Shown())
         Assert.True(Group("Weather").Visible And Group("Companions").Visible)
-        Assert.Equal("Name", Group("Observer").Controls.OfType(Of TextBox).Single().Text)
+        Assert.Equal("Name", TextOf("Observer").Text)
         Assert.NotNull(VisibleButton("Continue"))
     End Sub
 
@@ -105,14 +109,14 @@ Public Class FormGrundTests
         Answer("Age group", "Teen")
         Answer("Activity", "Walking", "Talking", "Walking")
         Answer("Group", "With child")
-        Group("Remark").Controls.OfType(Of TextBox).Single().Text = "tall man"
+        TextOf("Remark").Text = "tall man"
         VisibleButton("Save observation").PerformClick()
         Dim Zeilen = DataLines()
         Assert.Equal(3, Zeilen.Length)
         Assert.Matches("^1;A\d+;1;1;0;0;0;Name;2;0;1;0;0;0;1;0;tall man$", Zeilen(2))
         Assert.Equal(Zeilen(1).Split(";"c).Length, Zeilen(2).Split(";"c).Length)
         Assert.EndsWith("- Observation N# 2", Shown())
-        Assert.Equal("Type a remark", Group("Remark").Controls.OfType(Of TextBox).Single().Text)
+        Assert.Equal("Type a remark", TextOf("Remark").Text)
         VisibleButton("Save observation").PerformClick()
         Assert.Equal("Please answer: Group", VisibleButton("Please answer").Text)
         Assert.Equal(3, DataLines().Length)
@@ -122,7 +126,7 @@ Public Class FormGrundTests
     Public Sub SessionAnswersFollowTheRulesOfTheirTypes()
         Answer("Weather", "Sunny", "Rain")
         Answer("Companions", "None", "Child", "Dog")
-        Group("Observer").Controls.OfType(Of TextBox).Single().Text = "Jo"
+        TextOf("Observer").Text = "Jo"
         VisibleButton("Continue").PerformClick()
         AnswerObservation()
         VisibleButton("Save observation").PerformClick()
