@@ -520,7 +520,7 @@ Public Class Form_Grund
                             Fragen_Eingabe(i).Parent = Fragen_Group(i)
                             Fragen_Eingabe(i).Location = New Point(1, Startoben)
                             Fragen_Eingabe(i).Size = New Point(AntwortBreit - (Math.Truncate(AbstandZwischen / 2)), AntwortHoch)
-                            Fragen_Eingabe(i).Font = New Font("Arial", FontGross2S, FontStyle.Regular) 'Neue Fontgrösse
+                            Fragen_Eingabe(i).Font = New Font("Arial", FontGross2, FontStyle.Regular) 'Neue Fontgrösse
                             Fragen_Eingabe(i).BackColor = FarbeEingabeHinten
                             Fragen_Eingabe(i).ForeColor = FarbeVorne
                             FragenText(i) = Streamreader.ReadLine

@@ -90,6 +90,7 @@ Public Class FormGrundTests
         Assert.EndsWith(".txt- Observation N# 1", Shown())
         Assert.False(Group("Weather").Visible)
         Assert.True(Group("Age group").Visible)
+        Assert.Equal(14, TextOf("Remark").Font.Size)
         Dim Zeilen = DataLines()
         Assert.StartsWith("**Data", Zeilen(0))
         Assert.Equal("CountNumber;CodeObs;Weather;Companions_None;Companions_Child;Companions_Adult;Companions_Dog;Observer;" &
