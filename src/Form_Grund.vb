@@ -319,12 +319,7 @@ Public Class Form_Grund
     End Sub
 
     Private Sub Button_Antworten_Typ1_Click(sender As Object, e As EventArgs)
-        Dim i As Integer                                                     '2018, ein Panel weniger mit Farben
-        Dim AntwortIndex As Integer
-        Dim FragenIndex As Integer
-        FragenIndex = Math.Truncate(sender.tag / 100)
-        AntwortIndex = sender.tag - (FragenIndex * 100)
-        ' Type 1 alternatives toggle independently. The decoded indices are not needed here.
+        ' Type 1 alternatives toggle independently.
         If sender.backcolor = FarbeHinten Then
             sender.BackColor = AuswahlHinten
             sender.ForeColor = AuswahlVorne 'Color.Yellow
@@ -359,11 +354,6 @@ Public Class Form_Grund
     End Sub
 
     Private Sub Button_Antworten_Typ1_Click_Session(sender As Object, e As EventArgs)
-        Dim i As Integer                                                     '2018, ein Panel weniger mit Farben
-        Dim AntwortIndex As Integer
-        Dim FragenIndex As Integer
-        FragenIndex = Math.Truncate(sender.tag / 100)
-        AntwortIndex = sender.tag - (FragenIndex * 100)
         If sender.backcolor = FarbeHinten Then
             sender.BackColor = AuswahlHinten
             sender.ForeColor = AuswahlVorne 'Color.Yellow
