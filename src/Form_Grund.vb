@@ -369,7 +369,7 @@ Public Class Form_Grund
     ''' </summary>
     Private Sub Button_SessionSheet_Click(sender As Object, e As EventArgs)           'Button "Weiter - Speichern"
         Dim i, j, k As Integer
-        Dim DefinitieredeVar As String
+        Dim DefinierteVar As String
         Dim AlleBeantwortet As Boolean = True                       'Prüfung, ob alle Fentster beantwortet sind.
         Dim FragenFehlt As Integer                                  'Variable für die Nummer der Frage, die noch nicht beantwortet ist; Datenvergabe erfolgt innerhalb der If - Schleife!
         Dim FrageBeantw As Boolean
@@ -653,8 +653,8 @@ Public Class Form_Grund
                 For i = 1 To NFragenS
                     Select Case FragenTypS(i)
                         Case 2
-                            DefinitieredeVar = Replace(Fragen_GroupS(i).Text, " ", "_")
-                            DateiSPS.WriteLine("Value labels " & DefinitieredeVar)
+                            DefinierteVar = Replace(Fragen_GroupS(i).Text, " ", "_")
+                            DateiSPS.WriteLine("Value labels " & DefinierteVar)
                             For j = 1 To NAlternativenS(i)
                                 ' Type 2 codes are the alternative indices saved in the data
                                 ' lines, so alternative order in the configuration fixes what the
@@ -664,8 +664,8 @@ Public Class Form_Grund
                             DateiSPS.WriteLine(".")
                         Case 1, 3
                             For j = 1 To NAlternativenS(i)
-                                DefinitieredeVar = Replace(Fragen_GroupS(i).Text, " ", "_") & "_" & Replace(Fragen_ButtonS(i, j).Text, " ", "_")
-                                DateiSPS.WriteLine("Value labels " & DefinitieredeVar)
+                                DefinierteVar = Replace(Fragen_GroupS(i).Text, " ", "_") & "_" & Replace(Fragen_ButtonS(i, j).Text, " ", "_")
+                                DateiSPS.WriteLine("Value labels " & DefinierteVar)
                                 DateiSPS.WriteLine("0 ""No""")
                                 DateiSPS.WriteLine("1 ""Yes""")
                                 DateiSPS.WriteLine(".")
@@ -678,16 +678,16 @@ Public Class Form_Grund
                 For i = 1 To NFragen
                     Select Case FragenTyp(i)
                         Case 2
-                            DefinitieredeVar = Replace(Fragen_Group(i).Text, " ", "_")
-                            DateiSPS.WriteLine("Value labels " & DefinitieredeVar)
+                            DefinierteVar = Replace(Fragen_Group(i).Text, " ", "_")
+                            DateiSPS.WriteLine("Value labels " & DefinierteVar)
                             For j = 1 To NAlternativen(i)
                                 DateiSPS.WriteLine(j & " """ & Fragen_Button(i, j).Text & """ ")
                             Next
                             DateiSPS.WriteLine(".")
                         Case 1, 3
                             For j = 1 To NAlternativen(i)
-                                DefinitieredeVar = Replace(Fragen_Group(i).Text, " ", "_") & "_" & Replace(Fragen_Button(i, j).Text, " ", "_")
-                                DateiSPS.WriteLine("value labels " & DefinitieredeVar)
+                                DefinierteVar = Replace(Fragen_Group(i).Text, " ", "_") & "_" & Replace(Fragen_Button(i, j).Text, " ", "_")
+                                DateiSPS.WriteLine("value labels " & DefinierteVar)
                                 DateiSPS.WriteLine("0 ""No"" ")
                                 DateiSPS.WriteLine("1 ""Yes"" ")
                                 DateiSPS.WriteLine(".")
