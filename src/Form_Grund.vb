@@ -480,7 +480,7 @@ Public Class Form_Grund
                 ' The hidden auto-sized LabelGross, once given the button font, measures text
                 ' size. Half its width is the bottom button height here, and the full width is
                 ' used on the session sheet. Changing its designer text changes these heights.
-                buttonhoch = Math.Truncate(LabelGross.Size.Width / 2)
+                Buttonhoch = Math.Truncate(LabelGross.Size.Width / 2)
                 key = Streamreader.ReadLine
                 'FragenTyp einlesen
                 For i = 1 To NFragen
@@ -536,31 +536,31 @@ Public Class Form_Grund
                 Next
                 Weiter_Button = New Button
                 Weiter_Button.Parent = Me
-                Weiter_Button.Location = New Point(Math.Truncate(ScreenBreit / 2) - Math.Truncate(AntwortBreit / 2), ScreenHoch - buttonhoch - Startoben)
+                Weiter_Button.Location = New Point(Math.Truncate(ScreenBreit / 2) - Math.Truncate(AntwortBreit / 2), ScreenHoch - Buttonhoch - Startoben)
                 key = Streamreader.ReadLine
                 key = Streamreader.ReadLine
                 Weiter_Button.Text = key
                 Weiter_Button.Font = New Font("Arial", FontGross2, FontStyle.Regular)
-                Weiter_Button.Size = New Point(AntwortBreit, buttonhoch)
+                Weiter_Button.Size = New Point(AntwortBreit, Buttonhoch)
                 AddHandler Weiter_Button.Click, AddressOf Button_Weiter_Click
                 'Button  "Frage noch nicht beantwortet" ,
                 Fehlt_Button = New Button
                 Fehlt_Button.Parent = Me
-                Fehlt_Button.Location = New Point(Startlinks, ScreenHoch - buttonhoch - Startoben)
+                Fehlt_Button.Location = New Point(Startlinks, ScreenHoch - Buttonhoch - Startoben)
                 key = Streamreader.ReadLine
                 key = Streamreader.ReadLine
                 Fehlt_Button.Text = key
                 ' This is kept so the missing-answer message can append the question title to it.
                 Fehlt_Text = key
                 Fehlt_Button.Font = New Font("Arial", FontGross2, FontStyle.Regular)
-                Fehlt_Button.Size = New Point(Math.Truncate(AntwortBreit * 1.5), buttonhoch)
+                Fehlt_Button.Size = New Point(Math.Truncate(AntwortBreit * 1.5), Buttonhoch)
                 Fehlt_Button.TextAlign = ContentAlignment.MiddleLeft
                 Fehlt_Button.Visible = False
                 AddHandler Fehlt_Button.Click, AddressOf Button_Fehlt_Click
                 'Button "Anmerkung/sonstiges"
                 Anmerkung_Button = New Button
                 Anmerkung_Button.Parent = Me
-                Anmerkung_Button.Location = New Point(Weiter_Button.Location.X + Weiter_Button.Size.Width + AbstandZwischen, ScreenHoch - buttonhoch - Startoben)
+                Anmerkung_Button.Location = New Point(Weiter_Button.Location.X + Weiter_Button.Size.Width + AbstandZwischen, ScreenHoch - Buttonhoch - Startoben)
                 key = Streamreader.ReadLine
                 key = Streamreader.ReadLine
                 Anmerkung_Button.Text = key
@@ -568,14 +568,14 @@ Public Class Form_Grund
                 ' between.
                 Fehler = key
                 Anmerkung_Button.Font = New Font("Arial", FontGross2, FontStyle.Regular)
-                Anmerkung_Button.Size = New Point(Math.Truncate(AntwortBreit * 1.5), buttonhoch)
+                Anmerkung_Button.Size = New Point(Math.Truncate(AntwortBreit * 1.5), Buttonhoch)
                 Anmerkung_Button.TextAlign = ContentAlignment.MiddleLeft
                 AddHandler Anmerkung_Button.Click, AddressOf Button_Anmerkung_Click
                 'Eingabefeld Anmerkung
                 Anmerkung_Eingabe = New TextBox
                 Anmerkung_Eingabe.Parent = Me
-                Anmerkung_Eingabe.Location = New Point(Weiter_Button.Location.X + Weiter_Button.Size.Width + AbstandZwischen, ScreenHoch - 2 * buttonhoch - Startoben)
-                Anmerkung_Eingabe.Size = New Point(AntwortBreit, buttonhoch)
+                Anmerkung_Eingabe.Location = New Point(Weiter_Button.Location.X + Weiter_Button.Size.Width + AbstandZwischen, ScreenHoch - 2 * Buttonhoch - Startoben)
+                Anmerkung_Eingabe.Size = New Point(AntwortBreit, Buttonhoch)
                 Anmerkung_Eingabe.Font = New Font("Arial", FontGross2, FontStyle.Regular)
                 Anmerkung_Eingabe.BackColor = FarbeEingabeHinten
                 Anmerkung_Eingabe.ForeColor = FarbeVorne
@@ -583,8 +583,8 @@ Public Class Form_Grund
                 'Label Anmerkung
                 Anmerkung_Label = New Label
                 Anmerkung_Label.Parent = Me
-                Anmerkung_Label.Location = New Point(Weiter_Button.Location.X, ScreenHoch - 2 * buttonhoch - Startoben)
-                Anmerkung_Label.Size = New Point(AntwortBreit, buttonhoch)
+                Anmerkung_Label.Location = New Point(Weiter_Button.Location.X, ScreenHoch - 2 * Buttonhoch - Startoben)
+                Anmerkung_Label.Size = New Point(AntwortBreit, Buttonhoch)
                 Anmerkung_Label.Font = New Font("Arial", FontGross2, FontStyle.Regular)
                 Anmerkung_Label.ForeColor = FarbeVorne
                 key = Streamreader.ReadLine
@@ -806,7 +806,7 @@ Public Class Form_Grund
                 AntwortBreit = AntwortHoch
             End If        'neu 7.1
             LabelGross.Font = New Font("Arial", FontGross2S, FontStyle.Regular) 'neu 7.2
-            buttonhoch = LabelGross.Size.Width
+            Buttonhoch = LabelGross.Size.Width
             key = StreamreaderSession.ReadLine
             'Fragentyp einlesen
             For i = 1 To NFragenS
@@ -868,25 +868,25 @@ Public Class Form_Grund
             Weiter_ButtonS = New Button
             Weiter_ButtonS.Parent = Me
             ' The button is centred: half the screen width minus half the button width.
-            Weiter_ButtonS.Location = New Point(Math.Truncate(ScreenBreit / 2) - Math.Truncate(AntwortBreit / 2), ScreenHoch - buttonhoch - Startoben)
+            Weiter_ButtonS.Location = New Point(Math.Truncate(ScreenBreit / 2) - Math.Truncate(AntwortBreit / 2), ScreenHoch - Buttonhoch - Startoben)
             key = StreamreaderSession.ReadLine           'Lese nächste Zeile
             key = StreamreaderSession.ReadLine           'Lese nächste Zeile
             Weiter_ButtonS.Text = key
             Weiter_ButtonS.Font = New Font("Arial", FontGross2S, FontStyle.Regular)
-            Weiter_ButtonS.Size = New Point(AntwortBreit, buttonhoch)
+            Weiter_ButtonS.Size = New Point(AntwortBreit, Buttonhoch)
             AddHandler Weiter_ButtonS.Click, AddressOf Button_SessionSheet_Click
 
             '------------------------------------------ Button Fehlt------------------------------------
             'Button  "Frage noch nicht beantwortet" ,
             Fehlt_ButtonS = New Button
             Fehlt_ButtonS.Parent = Me
-            Fehlt_ButtonS.Location = New Point(Startlinks, ScreenHoch - buttonhoch - Startoben)
+            Fehlt_ButtonS.Location = New Point(Startlinks, ScreenHoch - Buttonhoch - Startoben)
             key = StreamreaderSession.ReadLine
             key = StreamreaderSession.ReadLine
             Fehlt_ButtonS.Text = key
             Fehlt_TextS = key
             Fehlt_ButtonS.Font = New Font("Arial", FontGross2S, FontStyle.Regular)
-            Fehlt_ButtonS.Size = New Point(AntwortBreit, buttonhoch)
+            Fehlt_ButtonS.Size = New Point(AntwortBreit, Buttonhoch)
             Fehlt_ButtonS.TextAlign = ContentAlignment.MiddleLeft
             Fehlt_ButtonS.Visible = False
             AddHandler Fehlt_ButtonS.Click, AddressOf Button_Fehlt_Click
