@@ -53,11 +53,11 @@ Public Class Form_Grund
     Private DataLabel As String             'Beginn der Zeile, beschreibt den Observer
     Private CodeDevice As String            'Kennzeichnung des Observers - Nummer?
     Private NameCode As String
-    Private NFragen As Integer              'Anzahl Fragen  von "config.txt"
+    Private NFragen As Integer              'Anzahl Fragen  von "ObservationConfig.txt"
     Private NAlternativen(MaxF) As Integer
     Private FragenTyp(MaxF) As Integer
     Private FragenText(MaxF) As String
-    Private NFragenS As Integer              'Anzahl Fragen  von "config.txt"
+    Private NFragenS As Integer              'Anzahl Fragen  von "ObservationConfigSession.txt"
     Private NAlternativenS(MaxF) As Integer
     Private FragenTypS(MaxF) As Integer
     Private FontGross As Integer
